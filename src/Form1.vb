@@ -127,7 +127,7 @@ Public Class Form1
     End Sub
 
     Private Sub getsamples()
-        tb1.Text += ScreenBuffer
+        tb1.Text = ScreenBuffer
 
     End Sub
 
