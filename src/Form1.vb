@@ -111,7 +111,7 @@ Public Class Form1
         Try
 
             ' Blocks until the marker arrives or ReadTimeout (3000 ms) expires; the marker is not
-            ' returned.
+            ' returned. On a timeout the text so far stays in the port for the next event.
             ScreenBuff.Append(SP1.ReadTo("endofstring"))
             ScreenBuffer = ScreenBuff.ToString
             If PortOpen = False Then
@@ -123,6 +123,7 @@ Public Class Form1
             If PortOpen = False Then
                 SP1.Close()
             End If
+        Catch ex As TimeoutException
         End Try
     End Sub
 

@@ -58,13 +58,16 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub ReceivedTextShowsInTb1EachMessageOnce()
+    Public Sub ReceivedTextShowsInTb1EachMessageOnceThoughItsMarkerComesLate()
         Using device As Process = Process.Start("socat", "pty,raw,echo=0,link=COM19 pty,raw,echo=0,link=device")
             Try
                 WaitFor(Function() File.Exists("COM19") AndAlso File.Exists("device"))
                 Using form As New Form1
                     form.Show()
-                    File.WriteAllText("device", "ONE endofstring")
+                    File.WriteAllText("device", "ONE ")
+                    Dim late As Stopwatch = Stopwatch.StartNew()
+                    WaitFor(Function() late.ElapsedMilliseconds > 4000)
+                    File.WriteAllText("device", "endofstring")
                     WaitFor(Function() form.tb1.Text <> "")
                     File.WriteAllText("device", "TWO endofstring")
                     WaitFor(Function() form.tb1.Text.Contains("TWO"))
