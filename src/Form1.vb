@@ -27,6 +27,8 @@ Public Class Form1
         Dim loopresult As Integer
         fs = New System.IO.FileStream("C:\testfold\reload.eeprom", IO.FileMode.Open)
         myReader = New System.IO.BinaryReader(fs)
+        ScreenBuff.Clear()
+        SerialBuff.Clear()
 
 
         ' Runs 32768 times, so exactly 32768 bytes are read. A file shorter than that makes

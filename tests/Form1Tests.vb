@@ -34,7 +34,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub ReadShowsTheFileAsHexSixteenBytesALine()
+    Public Sub ReadShowsTheFileAsHexSixteenBytesALineOnceOnEachClick()
         Using form As New Form1
             form.Show()
             form.cmdRead.PerformClick()
@@ -44,6 +44,8 @@ Public Class Form1Tests
             Next
             Assert.Equal(expected.ToString, form.tb1.Text.Replace(vbCr, ""))
             Assert.Equal("32767", form.Text)
+            form.cmdRead.PerformClick()
+            Assert.Equal(expected.ToString, form.tb1.Text.Replace(vbCr, ""))
         End Using
     End Sub
 
