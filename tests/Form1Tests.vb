@@ -50,9 +50,11 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub SendAfterReadShowsTheBytesAsUnbrokenHex()
+    Public Sub SendShowsNothingBeforeReadAndTheBytesAsUnbrokenHexAfter()
         Using form As New Form1
             form.Show()
+            form.cmdSend.PerformClick()
+            Assert.Equal("", form.tb2.Text)
             form.cmdRead.PerformClick()
             form.cmdSend.PerformClick()
             Assert.Equal(BitConverter.ToString(data).Replace("-", ""), form.tb2.Text)
