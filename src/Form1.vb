@@ -5,9 +5,9 @@ Public Class Form1
     Private myWriter As System.IO.BinaryReader
     Private myReader As System.IO.BinaryReader
     Dim ScreenBuffer As String
-    Dim ScreenBuff As StringBuilder = New StringBuilder(CInt(Short.MaxValue) + 1)
+    Dim ScreenBuff As StringBuilder = New StringBuilder(Short.MaxValue + 1)
     Dim SerialBuffer As String
-    Dim SerialBuff As StringBuilder = New StringBuilder(CInt(Short.MaxValue) + 1)
+    Dim SerialBuff As StringBuilder = New StringBuilder(Short.MaxValue + 1)
     Private PortOpen As Boolean
     Private Loaded As Boolean
 
