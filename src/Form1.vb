@@ -92,7 +92,6 @@ Public Class Form1
 
         fs = New System.IO.FileStream("C:\testfold\reload.eeprom", IO.FileMode.Open)
         myReader = New System.IO.BinaryReader(fs)
-        Dim lopoint As Integer = Val(Me.Text)
         Try
             tb2.Visible = False
             tb2.Text = SerialBuffer
